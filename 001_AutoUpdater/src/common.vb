@@ -3,7 +3,7 @@ Module common
         'do we have a user at all?
         Dim ui As Register.UserInfo = Nothing
         Dim tmp As String = Register.GetRegInfo(ui)
-        If tmp.Length > 0 And tmp <> "-1" Then
+        If tmp.Length > 0 And tmp <> "-1" And tmp <> CStr(False) Then
             Dim ret As Integer = 0
             Dim it As Integer
             For i = 0 To tmp.Length - 1
