@@ -98,7 +98,7 @@ Public Class frmAutoUpdater
         UpdateFile()
     End Sub
 
-    Private Sub client_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles client.DownloadFileCompleted
+    Private Sub client_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
         label3.Text = "文件接收完成"
         If Not nFlag Then
             If My.Computer.FileSystem.FileExists(path & "\" & fileName) Then
@@ -121,7 +121,7 @@ Public Class frmAutoUpdater
         End If
     End Sub
 
-    Private Sub client_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs) Handles client.DownloadProgressChanged
+    Private Sub client_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs)
         progressBar1.Value = e.ProgressPercentage
         icon_notify.Text = "PRIDETO 效率专家自动更新程序正在运行 (" & e.ProgressPercentage & "%)"
         Label1.Text = "已复制 " & (e.BytesReceived / 1024).ToString("f1") & "KB，共" & (e.TotalBytesToReceive / 1024).ToString("f1") & "KB"
