@@ -10,7 +10,6 @@ Friend Class UiDriver
     Private ReadOnly answers As Queue(Of String)
     Public DialogsShown As Integer
     Public MessagesShown As Integer
-    Public OnTick As Action(Of Form)
 
     Public Sub New(ParamArray answers As String())
         Me.answers = New Queue(Of String)(answers)
@@ -26,8 +25,6 @@ Friend Class UiDriver
             ElseIf f.GetType().Name = "MessageBoxForm" Then
                 MessagesShown += 1
                 f.Close()
-            ElseIf OnTick IsNot Nothing Then
-                OnTick(f)
             End If
         Next
     End Sub

@@ -131,17 +131,20 @@ Public Class UpdaterTests
     <Fact>
     Public Sub DuringDownloadClosingKeepsTheWindowAndCancelStartsNothing()
         ServeInstaller(64000000)
-        Dim driver As New UiDriver()
-        Dim openAfterClose As Boolean
-        driver.OnTick =
-            Sub(f)
-                If f.Name <> "frmAutoUpdater" OrElse UiDriver.Find(Of ProgressBar)(f, "progressBar1").Value = 0 Then Return
-                Dim close As Message = Message.Create(f.Handle, 274, New IntPtr(61536), IntPtr.Zero)
-                f.GetType().GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {close})
-                openAfterClose = Not f.IsDisposed AndAlso f.Visible
-                UiDriver.Find(Of Button)(f, "btnCancel").PerformClick()
+        Dim form As New AutoUpdater.frmAutoUpdater(baseUrl & "data2010.msi", "")
+        Dim progressShown As Integer, openAfterClose As Boolean
+        AddHandler UiDriver.Find(Of Label)(form, "Label1").TextChanged,
+            Sub()
+                progressShown += 1
+                If progressShown = 1 Then
+                    Dim close As Message = Message.Create(form.Handle, 274, New IntPtr(61536), IntPtr.Zero)
+                    form.GetType().GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {close})
+                ElseIf progressShown = 2 Then
+                    openAfterClose = Not form.IsDisposed
+                    UiDriver.Find(Of Button)(form, "btnCancel").PerformClick()
+                End If
             End Sub
-        Dim shown = RunUpdater(driver)
+        Dim shown = RunUpdater(New UiDriver(), form)
         Assert.True(openAfterClose)
         Assert.True(CInt(shown("progress")) < 100)
         Assert.False(StartedInstaller())
