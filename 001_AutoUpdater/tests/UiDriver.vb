@@ -2,14 +2,17 @@ Imports System.Net
 Imports System.Runtime.InteropServices
 Imports System.Windows.Forms
 
-' Plays the user for the updater's windows: a timer on the window's thread answers each frmDialog
-' with the next named button (Cancel once the answers run out) and closes message boxes.
+' Plays the user for the program's dialogs: a timer on the window's thread answers each frmDialog
+' and frmSetting with the next named button (Cancel once the answers run out), after Prepare has
+' had its say, and closes message boxes.
 Friend Class UiDriver
     Implements IDisposable
     Private WithEvents timer As New Timer With {.Interval = 20}
     Private ReadOnly answers As Queue(Of String)
-    Public DialogsShown As Integer
+    Private answering As Boolean
+    Public ReadOnly Seen As New List(Of String)
     Public MessagesShown As Integer
+    Public Prepare As Action(Of Form)
 
     Public Sub New(ParamArray answers As String())
         Me.answers = New Queue(Of String)(answers)
@@ -19,12 +22,19 @@ Friend Class UiDriver
     Private Sub timer_Tick(sender As Object, e As EventArgs) Handles timer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
             If Not f.Visible Then Continue For
-            If f.Name = "frmDialog" Then
-                DialogsShown += 1
-                Find(Of Button)(f, If(answers.Count > 0, answers.Dequeue(), "btnCancel")).PerformClick()
-            ElseIf f.GetType().Name = "MessageBoxForm" Then
+            If f.GetType().Name = "MessageBoxForm" Then
                 MessagesShown += 1
                 f.Close()
+            ElseIf Not answering AndAlso (f.Name = "frmDialog" OrElse f.Name = "frmSetting") Then
+                answering = True
+                Seen.Add(f.Name)
+                If Prepare IsNot Nothing Then Prepare(f)
+                Dim answer As Button = Find(Of Button)(f, If(answers.Count > 0, answers.Dequeue(), "btnCancel"))
+                ' Clicked from the queue, so that this timer ticks on in the message boxes it opens.
+                f.BeginInvoke(Sub()
+                                  answer.PerformClick()
+                                  answering = False
+                              End Sub)
             End If
         Next
     End Sub

@@ -110,7 +110,7 @@ Public Class UpdaterTests
         StartExcel()
         Dim driver As New UiDriver("btnRetry", "btnAbort")
         RunUpdater(driver)
-        Assert.Equal(2, driver.DialogsShown)
+        Assert.Equal({"frmDialog", "frmDialog"}, driver.Seen)
         Assert.True(excel.WaitForExit(5000))
         Assert.True(StartedInstaller())
     End Sub
@@ -121,7 +121,7 @@ Public Class UpdaterTests
         StartExcel()
         Dim driver As New UiDriver("btnCancel")
         RunUpdater(driver)
-        Assert.Equal(1, driver.DialogsShown)
+        Assert.Equal({"frmDialog"}, driver.Seen)
         Assert.False(excel.HasExited)
         Assert.False(StartedInstaller())
     End Sub

@@ -141,19 +141,19 @@ Public Class CustomInstaller
             ' Only InstallException is caught below. Registry errors propagate out of OnCommitted.
             Dim IsAutoOpen As Boolean = True
             Call getOfficeVer()
-            Dim getReg As RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & LastVer & ".0\Common\General")
+            Dim getReg As RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & LastVer & ".0\Excel\Options")
             ' Falls back to the 14.0 key only when the detected version's key is absent and its
             ' version string sorts before "14".
             If getReg Is Nothing And LastVer < "14" Then
                 LastVer = "14"
-                getReg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & LastVer & ".0\Common\General")
+                getReg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & LastVer & ".0\Excel\Options")
             End If
             ' Nothing is written unless the key holds more than one value.
             If Not getReg Is Nothing AndAlso getReg.ValueCount > 1 Then
                 Dim sortName() As String = getReg.GetValueNames
                 Dim listName As New ArrayList(sortName.Where(Function(d) d.Contains("OPEN")).ToArray)
-                ' The sort is by string, so "OPEN10" comes before "OPEN2". The number is taken
-                ' from whichever name sorts last.
+                ' The sort is by string, so "OPEN10" comes before "OPEN2"; the number is taken
+                ' from the highest one, not from the name that sorts last.
                 listName.Sort()
                 IsAutoOpen = False
                 For i = 0 To listName.Count - 1
@@ -169,7 +169,7 @@ Public Class CustomInstaller
                         ' Worked example: existing OPEN and OPEN1 give "1", so the new name is
                         ' OPEN2. A lone OPEN has no digits and gives OPEN1. No OPEN names at all
                         ' gives OPEN.
-                        Dim lastName As String = System.Text.RegularExpressions.Regex.Match(listName(listName.Count - 1).ToString, "\d+").Value
+                        Dim lastName As String = listName.Cast(Of String).Max(Function(n) Val(System.Text.RegularExpressions.Regex.Match(n, "\d+").Value)).ToString
 
                         If lastName <> "" Then
                             newName = "OPEN" & (Integer.Parse(lastName) + 1).ToString
@@ -309,6 +309,7 @@ Public Class CustomInstaller
 
     Protected Overrides Sub OnAfterInstall(ByVal savedState As System.Collections.IDictionary)
         MyBase.OnAfterInstall(savedState)
+        Call New frmSetting().ShowDialog()
     End Sub
 #End Region
 
