@@ -1,13 +1,9 @@
-Imports System.Net
-Imports System.Runtime.InteropServices
-Imports System.Windows.Forms
-
 ' Plays the user for the program's dialogs: a timer on the window's thread answers each frmDialog
 ' and frmSetting with the next named button (Cancel once the answers run out), after Prepare has
 ' had its say, and closes message boxes.
 Friend Class UiDriver
     Implements IDisposable
-    Private WithEvents timer As New Timer With {.Interval = 20}
+    Private WithEvents timer As New Windows.Forms.Timer With {.Interval = 20}
     Private ReadOnly answers As Queue(Of String)
     Private answering As Boolean
     Public ReadOnly Seen As New List(Of String)

@@ -1,7 +1,3 @@
-Imports System.Globalization
-Imports System.Threading
-Imports System.Windows.Forms
-
 ' Jobs 2 to 5 and 7, behind the licence check: the program's own windows and service client,
 ' started as Main starts them, against the licence server's stand-in.
 Public Class UpdaterTests

@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ' Jobs 9 to 11: the custom action through its installer class, as the setup host runs it, with

@@ -1,8 +1,6 @@
 ' Stand-in for the framework's System.Configuration.Install, used where Windows is not: Mono's
 ' Installer leaves Install, Commit, Uninstall and Rollback empty, so a custom action's Before and
 ' After steps never run there. This one runs them, with the members the custom action calls.
-Imports System.Collections
-Imports System.Collections.Specialized
 
 Namespace System.Configuration.Install
 
