@@ -62,6 +62,13 @@ Friend Class UiDriver
         t.Start()
     End Sub
 
+    ' A running Office program, as the code looks for it: a copy of sleep under the program's name.
+    Public Shared Function StartOffice(folder As String, name As String) As Process
+        Dim exe As String = IO.Path.Combine(folder, name)
+        IO.File.Copy("/bin/sleep", exe)
+        Return Process.Start(exe, "60")
+    End Function
+
     Public Shared Function FreePort() As Integer
         Dim l As New Sockets.TcpListener(IPAddress.Loopback, 0)
         l.Start()

@@ -45,10 +45,7 @@ Public Class UpdaterTests
     End Function
 
     Private Sub StartExcel()
-        Dim exe As String = Path.Combine(temp, "EXCEL")
-        File.Copy("/bin/sleep", exe)
-        UiDriver.MarkExecutableWhenCreated(exe)
-        excel = Process.Start(exe, "60")
+        excel = UiDriver.StartOffice(temp, "EXCEL")
         Assert.NotEmpty(Process.GetProcessesByName("EXCEL"))
     End Sub
 

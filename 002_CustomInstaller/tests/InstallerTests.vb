@@ -33,9 +33,7 @@ Public Class InstallerTests
     End Sub
 
     Private Function StartOffice(name As String) As Process
-        Dim exe As String = Path.Combine(temp, name)
-        File.Copy("/bin/sleep", exe)
-        Dim p As Process = Process.Start(exe, "60")
+        Dim p As Process = UiDriver.StartOffice(temp, name)
         running.Add(p)
         Return p
     End Function
