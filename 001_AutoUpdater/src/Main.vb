@@ -10,7 +10,7 @@ Module Main
 	Private Const SW_RESTORE = 9
 	Private Const SW_SHOWNOACTIVATE = 4
 
-	Private Declare Function ShowWindowAsync Lib "user32" (ByVal hWnd As IntPtr, ByVal nCmdShow As Long) As Long
+	Private Declare Function ShowWindowAsync Lib "user32" (ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Integer
 	Private Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Long
     Private Declare Function GetWindowText Lib "user32.dll" Alias "GetWindowTextA" (ByVal hWnd As IntPtr, ByVal prmstrString As String, ByVal nMaxCount As Integer) As Long
 	Private Declare Function ShowWindow Lib "user32" (ByVal hwnd As IntPtr, ByVal nCmdShow As Integer) As Integer
@@ -103,10 +103,15 @@ Module Main
             Dim procs2() As Process = procs.Where(Function(proc) proc.Id <> procCurrent.Id).ToArray
 			Dim windowHandle As Long = 0     ' 初始化窗口句柄
             For Each p As Process In procs2
-                If p.MainModule.FileName = System.Reflection.Assembly.GetExecutingAssembly().Location.Replace("/", "\\") Then
-                    windowHandle = p.MainWindowHandle()
-                    Exit For
-                End If
+                ' Another user's process, or one of other bitness, does not let its module be read;
+                ' it is passed over.
+                Try
+                    If p.MainModule.FileName = System.Reflection.Assembly.GetExecutingAssembly().Location.Replace("/", "\\") Then
+                        windowHandle = p.MainWindowHandle()
+                        Exit For
+                    End If
+                Catch ex As Exception
+                End Try
             Next
             ' MainWindowHandle is zero when the other copy has no main window, and then nothing is
             ' shown.

@@ -101,9 +101,16 @@ Public Class frmAutoUpdater
     Private Sub client_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
         label3.Text = "文件接收完成"
         If Not nFlag Then
+            If e.Error IsNot Nothing Then
+                MessageBox.Show("PRIDETO 效率专家自动升级失败！" & vbCrLf & e.Error.Message, "自动升级", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Me.icon_notify.Dispose()
+                Me.Close()
+                Exit Sub
+            End If
             If My.Computer.FileSystem.FileExists(path & "\" & fileName) Then
                 Dim myFileInfo As New FileInfo(System.IO.Path.Combine(path, fileName))
-                If myFileInfo.Length <> fileLength Then
+                ' A total of -1 means the server sent no length, and then no length is compared.
+                If fileLength >= 0 And myFileInfo.Length <> fileLength Then
                     MessageBox.Show("PRIDETO 效率专家自动升级失败！" & vbCrLf & "安装包下载不完整，请重新运行升级程序！", "自动升级", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     myFileInfo.Delete()
                     Me.icon_notify.Dispose()
@@ -132,7 +139,7 @@ Public Class frmAutoUpdater
         fileName = updateUrl.Substring(updateUrl.LastIndexOf("/") + 1, updateUrl.Length - updateUrl.LastIndexOf("/") - 1)
         If System.Environment.Is64BitOperatingSystem Then
             Dim oldfileName As String = fileName
-            fileName = fileName.Replace(".", "_x64.")
+            fileName = System.IO.Path.GetFileNameWithoutExtension(fileName) & "_x64" & System.IO.Path.GetExtension(fileName)
             updateUrl = updateUrl.Replace(oldfileName, fileName)
         End If
 

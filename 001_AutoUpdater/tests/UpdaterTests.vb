@@ -120,6 +120,16 @@ Public Class UpdaterTests
     End Sub
 
     <Fact>
+    Public Sub FailedDownloadIsReportedAndAsksNothingOfOffice()
+        StartExcel()
+        Dim driver As New UiDriver()
+        RunUpdater(driver)
+        Assert.Empty(driver.Seen)
+        Assert.Equal(1, driver.MessagesShown)
+        Assert.False(excel.HasExited)
+    End Sub
+
+    <Fact>
     Public Sub CancelDuringDownloadClosesAndStartsNothing()
         ServeInstaller(64000000)
         Dim form As New AutoUpdater.frmAutoUpdater(baseUrl & "data2010.msi", "")
