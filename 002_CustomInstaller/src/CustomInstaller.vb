@@ -182,9 +182,10 @@ Public Class CustomInstaller
                     End If
                     My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & LastVer & ".0\Excel\Options", newName, "/A " & Chr(34) & "pridetoExcelAddin.Functions" & Chr(34))
                 End If
-                ' Any existing OPEN1 under 14.0 is overwritten, whether or not the add-in was
-                ' already listed there.
-                If LastVer <> "14" Then My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\14.0\Excel\Options", "OPEN1", "/A " & Chr(34) & "pridetoExcelAddin.Functions" & Chr(34))
+                ' OPEN1 under 14.0 is written only where it is free, so another add-in's entry stays.
+                If LastVer <> "14" AndAlso CStr(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\14.0\Excel\Options", "OPEN1", "")) = "" Then My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\14.0\Excel\Options", "OPEN1", "/A " & Chr(34) & "pridetoExcelAddin.Functions" & Chr(34))
+                getReg.Close()
+            ElseIf Not getReg Is Nothing Then
                 getReg.Close()
             End If
         Catch ex As InstallException

@@ -6,6 +6,7 @@ Public Class InstallerTests
     Implements IDisposable
     Private Const Addin As String = "HKEY_CURRENT_USER\Software\PRIDETO\Office\Addin"
     Private Const Office16 As String = "HKEY_CURRENT_USER\Software\Microsoft\Office\16.0"
+    Private Const Office14Options As String = "HKEY_CURRENT_USER\Software\Microsoft\Office\14.0\Excel\Options"
     Private ReadOnly temp As String = Path.Combine(Path.GetTempPath(), "installer-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly officeUI As String
     Private ReadOnly running As New List(Of Process)
@@ -138,6 +139,14 @@ Public Class InstallerTests
         Dim options As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\16.0\Excel\Options")
         Assert.Equal("/A ""pridetoExcelAddin.Functions""", options.GetValue(expected))
         Assert.Equal(before + If(expected = "OPEN1", 0, 1), options.ValueCount)
+        Assert.Equal("/A ""pridetoExcelAddin.Functions""", Registry.GetValue(Office14Options, "OPEN1", Nothing))
         Assert.Equal(0, WordSettingsByte())
+    End Sub
+
+    <Fact>
+    Public Sub CommitLeavesAnotherAddinsOpen1UnderOffice14()
+        Registry.SetValue(Office14Options, "OPEN1", "/R other.xlam")
+        NewSetup().Commit(New Hashtable)
+        Assert.Equal("/R other.xlam", Registry.GetValue(Office14Options, "OPEN1", Nothing))
     End Sub
 End Class
