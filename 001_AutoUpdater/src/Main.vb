@@ -100,9 +100,9 @@ Module Main
             ' A second copy starts no window. It finds another process running the same executable
             ' and brings that process's main window forward.
             Dim procs() As Process = Process.GetProcessesByName(procCurrent.ProcessName)
-            Dim procs2() As Process = procs.Where(Function(proc) proc.Id <> procCurrent.Id).ToArray
+            Dim otherProcs() As Process = procs.Where(Function(proc) proc.Id <> procCurrent.Id).ToArray
 			Dim windowHandle As Long = 0     ' 初始化窗口句柄
-            For Each p As Process In procs2
+            For Each p As Process In otherProcs
                 ' Another user's process, or one of other bitness, does not let its module be read;
                 ' it is passed over.
                 Try
@@ -116,7 +116,7 @@ Module Main
             ' MainWindowHandle is zero when the other copy has no main window, and then nothing is
             ' shown.
             If windowHandle <> 0 Then
-                Dim lngReturnValue As Long = ShowWindowAsync(windowHandle, SW_SHOWNORMAL)
+                ShowWindowAsync(windowHandle, SW_SHOWNORMAL)
                 SetForegroundWindow(windowHandle)
             End If
 		End If
