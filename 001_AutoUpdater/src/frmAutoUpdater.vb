@@ -10,7 +10,7 @@ Public Class frmAutoUpdater
     Private fileName As String
     Private path As String
     Private applicationFile As String = "data2010"
-    Private nFlag As Boolean = False
+    Private isFinished As Boolean = False
     Private latestVersion As String = ""
     Private fileLength As Long
 
@@ -100,7 +100,7 @@ Public Class frmAutoUpdater
 
     Private Sub client_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
         label3.Text = "文件接收完成"
-        If Not nFlag Then
+        If Not isFinished Then
             If e.Error IsNot Nothing Then
                 MessageBox.Show("PRIDETO 效率专家自动升级失败！" & vbCrLf & e.Error.Message, "自动升级", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Me.icon_notify.Dispose()
@@ -145,7 +145,7 @@ Public Class frmAutoUpdater
 
         path = GetTempFolder()
         Try
-            Dim request As WebRequest = WebRequest.Create(updateUrl)
+            WebRequest.Create(updateUrl)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "PRIDETO 效率专家")
         End Try
@@ -216,10 +216,10 @@ Public Class frmAutoUpdater
             Dim existPowerPointProcess As Boolean = False
             Dim existWordProcess As Boolean = False
 
-            Dim singleX As Boolean = True
+            Dim isChecking As Boolean = True
             Try
-                Dim revDialogWin As New frmDialog()
-                While singleX
+                Dim officeDialog As New frmDialog()
+                While isChecking
                     retXls = System.Diagnostics.Process.GetProcessesByName("EXCEL").Count
                     retWord = System.Diagnostics.Process.GetProcessesByName("WINWORD").Count
                     If retWord > 0 Then
@@ -235,9 +235,9 @@ Public Class frmAutoUpdater
                     End If
                     If retXls > 0 Or existPowerPointProcess Or existWordProcess Then
                         TopMost = False
-                        Dim retVal As DialogResult = revDialogWin.ShowDialog()
+                        Dim retVal As DialogResult = officeDialog.ShowDialog()
                         If retVal = DialogResult.Cancel Then
-                            singleX = False
+                            isChecking = False
                             Me.icon_notify.Dispose()
                             Me.Close()
                             Exit Sub
@@ -276,10 +276,10 @@ Public Class frmAutoUpdater
                                 singleP.Dispose()
                             Next
                             myProcess = Nothing
-                            singleX = False
+                            isChecking = False
                         End If
                     Else
-                        singleX = False
+                        isChecking = False
                     End If
                 End While
             Catch ex As Exception
@@ -289,7 +289,7 @@ Public Class frmAutoUpdater
             If My.Computer.FileSystem.FileExists(path & "\" & fileName) Then
                 System.Diagnostics.Process.Start(path & "\" & fileName)
             End If
-            nFlag = True
+            isFinished = True
         Catch ex As Exception
             MessageBox.Show("PRIDETO 效率专家自动升级失败！" & vbCrLf & ex.Message, "自动升级", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
@@ -301,7 +301,7 @@ Public Class frmAutoUpdater
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         client.CancelAsync()
         client.Dispose()
-        nFlag = True
+        isFinished = True
         Me.icon_notify.Dispose()
         Me.Close()
     End Sub
