@@ -4,7 +4,6 @@ Public Class frmSetting
         Dim FS As IO.FileStream
         Dim sUserFolder As String
         Dim sb As Text.StringBuilder
-        Dim TF As Boolean = False
         Try
             ' Resolves to %LOCALAPPDATA%\Microsoft\OFFICE, where Office keeps the per-user
             ' .officeUI files.
@@ -177,11 +176,9 @@ Public Class frmSetting
 
     Private Sub SetWordSetting()
         Try
-            Dim sb As Byte()
-            Dim TB As Integer
+            Dim settings As Byte()
             Try
-                TB = &H7
-                My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\PRIDETO\Office\Addin\Word\CustomSetting", "ViewType", TB)
+                My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\PRIDETO\Office\Addin\Word\CustomSetting", "ViewType", &H7)
                 My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\PRIDETO\Office\Addin\Word\CustomSetting", "ViewTypeFlag", 1)
                 My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\PRIDETO\Office\Addin\Word\CustomSetting", "DisplayRulers", 1) '显示标尺
                 My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\PRIDETO\Office\Addin\Word\CustomSetting", "DocumentMap", 1) '导航窗格
@@ -200,13 +197,13 @@ Public Class frmSetting
 
                 ' The key follows getOfficeVer: a result of 16 reads Office\16.0\Word\Data. A
                 ' missing key or value gives Nothing, and the byte patch is then skipped.
-                sb = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & getOfficeVer() & ".0\Word\Data", "Settings", Nothing)
-                If sb IsNot Nothing Then
+                settings = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & getOfficeVer() & ".0\Word\Data", "Settings", Nothing)
+                If settings IsNot Nothing Then
                     ' Index 318 must lie inside the stored binary value. A shorter array throws,
                     ' the inner Catch swallows it, and the write-back, the shortcut step and the
                     ' message are all skipped.
-                    sb(318) = 0
-                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & getOfficeVer() & ".0\Word\Data", "Settings", sb)
+                    settings(318) = 0
+                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & getOfficeVer() & ".0\Word\Data", "Settings", settings)
                 End If
 
                 If TestShortCutCreate() Then
