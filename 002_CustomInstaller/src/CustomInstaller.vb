@@ -150,8 +150,7 @@ Public Class CustomInstaller
             End If
             ' Nothing is written unless the key holds more than one value.
             If Not getReg Is Nothing AndAlso getReg.ValueCount > 1 Then
-                Dim sortName() As String = getReg.GetValueNames
-                Dim listName As New ArrayList(sortName.Where(Function(d) d.Contains("OPEN")).ToArray)
+                Dim listName As New ArrayList(getReg.GetValueNames.Where(Function(d) d.Contains("OPEN")).ToArray)
                 ' The sort is by string, so "OPEN10" comes before "OPEN2"; the number is taken
                 ' from the highest one, not from the name that sorts last.
                 listName.Sort()
@@ -169,10 +168,10 @@ Public Class CustomInstaller
                         ' Worked example: existing OPEN and OPEN1 give "1", so the new name is
                         ' OPEN2. A lone OPEN has no digits and gives OPEN1. No OPEN names at all
                         ' gives OPEN.
-                        Dim lastName As String = listName.Cast(Of String).Max(Function(n) Val(System.Text.RegularExpressions.Regex.Match(n, "\d+").Value)).ToString
+                        Dim highestNumber As String = listName.Cast(Of String).Max(Function(n) Val(System.Text.RegularExpressions.Regex.Match(n, "\d+").Value)).ToString
 
-                        If lastName <> "" Then
-                            newName = "OPEN" & (Integer.Parse(lastName) + 1).ToString
+                        If highestNumber <> "" Then
+                            newName = "OPEN" & (Integer.Parse(highestNumber) + 1).ToString
                         Else
                             newName = "OPEN1"
                         End If
@@ -195,10 +194,10 @@ Public Class CustomInstaller
             ' Returns Nothing when the key or value is missing, so the write is skipped. A value
             ' that is not binary, or holds fewer than &H13F bytes, throws past the
             ' InstallException handler.
-            Dim getReg As Byte() = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & LastVer & ".0\Word\Data", "Settings", Nothing)
-            If Not getReg Is Nothing Then
-                getReg(&H13E) = 0
-                My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & LastVer & ".0\Word\Data", "Settings", getReg)
+            Dim settings As Byte() = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & LastVer & ".0\Word\Data", "Settings", Nothing)
+            If Not settings Is Nothing Then
+                settings(&H13E) = 0
+                My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & LastVer & ".0\Word\Data", "Settings", settings)
             End If
         Catch ex As InstallException
         End Try
