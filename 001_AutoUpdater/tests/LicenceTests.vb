@@ -1,7 +1,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Job 1, the licence check, and job 8, the registration record helpers, through the program's
-' own classes. No registration key is ever made.
+' The licence check and the registration record helpers, through the program's own classes. No
+' registration key is ever made.
 Public Class LicenceTests
     Private ReadOnly regFile As String
 

@@ -1,5 +1,6 @@
-' Jobs 2 to 5 and 7, behind the licence check: the program's own windows and service client,
-' started as Main starts them, against the licence server's stand-in.
+' Behind the licence check: the interface language, the update, the Office dialog, Cancel during
+' the download and the service client, through the program's own windows and client, started as
+' Main starts them, against the licence server's stand-in.
 Public Class UpdaterTests
     Implements IDisposable
     Private ReadOnly temp As String = Path.Combine(Path.GetTempPath(), "autoupdater-" & Guid.NewGuid().ToString("N"))

@@ -1,7 +1,8 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Jobs 9 to 11: the custom action through its installer class, as the setup host runs it, with
-' Office's keys, folders and running programs made as Office would have them.
+' The custom action's install, settings, commit and uninstall steps through its installer class,
+' as the setup host runs it, with Office's keys, folders and running programs made as Office
+' would have them.
 Public Class InstallerTests
     Implements IDisposable
     Private Const Addin As String = "HKEY_CURRENT_USER\Software\PRIDETO\Office\Addin"
